@@ -1,0 +1,141 @@
+Imports System.Windows.Forms
+Imports System.Runtime.InteropServices
+Imports System.IO
+Imports Microsoft.Office.Interop.Word
+
+Partial Public Class Word
+
+    Private w As Document
+    Private app As Microsoft.Office.Interop.Word.Application
+    ''' <summary>
+    ''' Start and end offsets of the range that Write and WriteLine append to.
+    ''' </summary>
+    Private st As Integer = 0, se As Integer = 0
+
+    ''' <summary>
+    ''' Shared, so every Word instance reports the same most recent error.
+    ''' </summary>
+    Private Shared _InnerException As Exception
+
+    Public Property InnerException As Exception
+        Get
+            Return _InnerException
+        End Get
+        Set(ByVal value As Exception)
+            _InnerException = value
+        End Set
+    End Property
+
+    Public Sub New()
+        app = New ApplicationClass()
+        w = app.Documents.Add
+
+    End Sub
+    Public Sub New(ByVal file As String)
+
+        app = New ApplicationClass()
+        w = app.Documents.Open(file)
+
+    End Sub
+
+    Public Sub ClearText()
+        w.Range().Text = ""
+    End Sub
+    Public Sub ClearFormFields()
+        w.ResetFormFields()
+    End Sub
+
+    Public Sub Write(ByVal str As String)
+        ' Reads the range text and assigns it back with str appended, so the whole range is
+        ' replaced.
+        w.Range(st, se).Text &= str
+    End Sub
+    Public Sub WriteLine(ByVal str As String)
+        w.Range(st, se).Text &= str & vbCrLf
+    End Sub
+
+    Public Function GetBookMarksName() As List(Of String)
+        Dim courentList As New List(Of String)
+        For Each bk As Bookmark In w.Bookmarks
+            courentList.Add(bk.Name)
+        Next
+        Return courentList
+    End Function
+    Public Function Exists(ByVal id As String) As Boolean
+        Return w.Bookmarks.Exists(id)
+    End Function
+    Public Sub MergeFiles(ByVal file() As String, ByVal output As String)
+        Dim vFile As String
+        Dim newFile As Document = app.Documents.Add()
+        For Each vFile In file
+            newFile.ActiveWindow.Selection.InsertFile(vFile)
+            ' Each source is deleted right after it is inserted, so it is already gone if a later
+            ' insert or the save fails.
+            System.IO.File.Delete(vFile)
+        Next
+        newFile.SaveAs(output)
+        newFile.Close()
+
+    End Sub
+    Public Sub MergeFiles(ByVal bookmarkName As String, ByVal file() As String)
+        Dim courentRange As Range = GetBookMark(bookmarkName), vFile As String
+        ' If no bookmark range is found, the files are inserted into the whole document.
+        If courentRange Is Nothing Then
+            courentRange = w.Range()
+        End If
+        For Each vFile In file
+            courentRange.InsertFile(vFile)
+        Next
+    End Sub
+
+    Public Sub DeleteFiles(ByVal files() As String)
+        Dim vFile As String
+        For Each vFile In files
+            If System.IO.File.Exists(vFile) Then
+                System.IO.File.Delete(vFile)
+            End If
+        Next
+    End Sub
+
+    Public Sub SaveAs(ByVal filename As String)
+        Try
+            ' Any existing file at filename is removed before saving.
+            If System.IO.File.Exists(filename) Then : System.IO.File.Delete(filename) : End If
+            w.SaveAs(filename)
+            ' Pumps Windows messages until Word reports the document saved.
+            While Not w.Saved
+                System.Windows.Forms.Application.DoEvents()
+            End While
+            ' Errors are stored rather than thrown. A successful save clears them, so callers
+            ' check Exception().
+            _InnerException = Nothing
+        Catch ex As Exception
+            _InnerException = ex
+        End Try
+    End Sub
+
+    Public Sub Close()
+        Try
+            w.Close()
+            app.Quit()
+            w = Nothing
+            GC.Collect()
+        Catch ex As Exception
+            _InnerException = ex
+        Finally
+            ' Runs even after a failure and ends every WINWORD process on the machine.
+            Kill()
+        End Try
+       
+    End Sub
+
+    Public Shared Sub Kill()
+        Dim proc() = Process.GetProcessesByName("WINWORD")
+        For Each p As Process In proc
+            p.Kill()
+        Next
+    End Sub
+    Public Shared Function Exception() As Exception
+        Return _InnerException
+    End Function
+End Class
