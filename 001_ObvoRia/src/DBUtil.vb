@@ -108,8 +108,8 @@ Public Class DBUtil
     End Property
 
     ''' <summary>
-    ''' Holds a dataset for every top-level element that is not otherwise recognised.
-    ''' GetDataSetFromXML only appends to this list, so repeated loads accumulate entries.
+    ''' Holds a dataset for every top-level element of the last loaded file that is not otherwise
+    ''' recognised.
     ''' </summary>
     Public Shared Property IntroDataSet() As List(Of DataSet)
         Get
@@ -146,8 +146,9 @@ Public Class DBUtil
         ' the original as InnerException.
         Try
 
-            ' Cleared so that only this file's FULLPAPER entries are returned.
+            ' Cleared so that only this file's FULLPAPER entries are returned, and only its intro kept.
             listDataSet.Clear() 'Mapping to data
+            _IntroDataSet.Clear()
 
             ' Load the XML file into the XmlDocument
             Dim xmlDoc As New XmlDocument
