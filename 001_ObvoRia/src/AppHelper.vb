@@ -298,12 +298,12 @@ Public Class AppHelper
             Dim val = ""
             ' Each Replace call runs over the whole template in chain order. A placeholder that is
             ' the start of a longer one therefore has to be replaced after the longer ones. That
-            ' is why $ResultG_AU, $ResultG_Aplus and $ResultG_Aminus come before $ResultG_A,
-            ' $ResultG_PD before $ResultG_P, $ResultG_TR before $ResultG_T, and $ResultG_IP before
+            ' is why $ResultG_AU, $ResultG_Aplus and $ResultG_Aminus come before $ResultG_A (and
+            ' the plus and minus of B, C and D before B, C and D), $ResultG_PD before $ResultG_P, $ResultG_TR before $ResultG_T, and $ResultG_IP before
             ' $ResultG_I. Done the other way round, "$ResultG_Aplus" would become the A count
             ' followed by the literal text "plus". Every column here goes through ToString, so a
             ' DBNull count prints as an empty cell.
-            sb.AppendLine(ItemCurr_Cat4SubjectResult.Replace("$CURR_BranchID", row("CURR_BranchID").ToString()).Replace("$subjectname", row("subjectname").ToString()).Replace("$ResultPeriod", row("ResultPeriod").ToString()).Replace("$ResultG_AU", row("ResultG_AU").ToString()).Replace("$ResultG_IP", row("ResultG_IP").ToString()).Replace("$ResultG_TR", row("ResultG_TR").ToString()).Replace("$ResultG_Aplus", row("ResultG_Aplus").ToString()).Replace("$ResultG_Aminus", row("ResultG_Aminus").ToString()).Replace("$ResultG_A", row("ResultG_A").ToString()).Replace("$ResultG_Bplus", row("ResultG_Bplus").ToString()).Replace("$ResultG_B", row("ResultG_B").ToString()).Replace("$ResultG_Bminus", row("ResultG_Bminus").ToString()).Replace("$ResultG_Cplus", row("ResultG_Cplus").ToString()).Replace("$ResultG_C", row("ResultG_C").ToString()).Replace("$ResultG_Cminus", row("ResultG_Cminus").ToString()).Replace("$ResultG_Dplus", row("ResultG_Dplus").ToString()).Replace("$ResultG_D", row("ResultG_D").ToString()).Replace("$ResultG_Dminus", row("ResultG_Dminus").ToString()).Replace("$ResultG_F", row("ResultG_F").ToString()).Replace("$ResultG_S", row("ResultG_S").ToString()).Replace("$ResultG_U", row("ResultG_U").ToString()).Replace("$ResultG_V", row("ResultG_V").ToString()).Replace("$ResultG_W", row("ResultG_W").ToString()).Replace("$ResultG_I", row("ResultG_I").ToString()).Replace("$ResultG_PD", row("ResultG_PD").ToString()).Replace("$ResultG_P", row("ResultG_P").ToString()).Replace("$ResultG_T", row("ResultG_T").ToString()).Replace("$Totalregist", row("Totalregist").ToString()).Replace("$totalPass", row("totalPass").ToString()).Replace("$ResultG_E", row("ResultG_E").ToString()))
+            sb.AppendLine(ItemCurr_Cat4SubjectResult.Replace("$CURR_BranchID", row("CURR_BranchID").ToString()).Replace("$subjectname", row("subjectname").ToString()).Replace("$ResultPeriod", row("ResultPeriod").ToString()).Replace("$ResultG_AU", row("ResultG_AU").ToString()).Replace("$ResultG_IP", row("ResultG_IP").ToString()).Replace("$ResultG_TR", row("ResultG_TR").ToString()).Replace("$ResultG_Aplus", row("ResultG_Aplus").ToString()).Replace("$ResultG_Aminus", row("ResultG_Aminus").ToString()).Replace("$ResultG_A", row("ResultG_A").ToString()).Replace("$ResultG_Bplus", row("ResultG_Bplus").ToString()).Replace("$ResultG_Bminus", row("ResultG_Bminus").ToString()).Replace("$ResultG_B", row("ResultG_B").ToString()).Replace("$ResultG_Cplus", row("ResultG_Cplus").ToString()).Replace("$ResultG_Cminus", row("ResultG_Cminus").ToString()).Replace("$ResultG_C", row("ResultG_C").ToString()).Replace("$ResultG_Dplus", row("ResultG_Dplus").ToString()).Replace("$ResultG_Dminus", row("ResultG_Dminus").ToString()).Replace("$ResultG_D", row("ResultG_D").ToString()).Replace("$ResultG_F", row("ResultG_F").ToString()).Replace("$ResultG_S", row("ResultG_S").ToString()).Replace("$ResultG_U", row("ResultG_U").ToString()).Replace("$ResultG_V", row("ResultG_V").ToString()).Replace("$ResultG_W", row("ResultG_W").ToString()).Replace("$ResultG_I", row("ResultG_I").ToString()).Replace("$ResultG_PD", row("ResultG_PD").ToString()).Replace("$ResultG_P", row("ResultG_P").ToString()).Replace("$ResultG_T", row("ResultG_T").ToString()).Replace("$Totalregist", row("Totalregist").ToString()).Replace("$totalPass", row("totalPass").ToString()).Replace("$ResultG_E", row("ResultG_E").ToString()))
         Next
 
         sb.AppendLine(FooterA)
@@ -464,7 +464,7 @@ Public Class AppHelper
         Init()
 
         Dim sb As StringBuilder = New StringBuilder()
-        sb.AppendLine(HeaderCurr_Cat7)
+        sb.AppendLine(HeaderCurr_Cat6Summary)
 
         Dim kpinum As Integer = 0
         For Each row As DataRowView In cat6.DefaultView
@@ -805,8 +805,8 @@ Public Class AppHelper
 
         ' yearMin and yearMax must be integer strings that fit Int16. CInt throws on other text,
         ' and the narrowing assignment throws OverflowException above 32767. Column names are read
-        ' from cat3 at indexes yearMin through yearMax inclusive, so cat3 needs more than yearMax
-        ' columns.
+        ' from cat3 at indexes 2 through 2 + yearMax - yearMin, the columns that
+        ' ItemCurr_Cat3STDstill writes.
         Dim YearMin_int As Int16 = CInt(yearMin)
         Dim YearMax_int As Int16 = CInt(yearMax)
         Dim col As Int16 = YearMax_int - YearMin_int
@@ -815,7 +815,7 @@ Public Class AppHelper
         ' writes the same number of data cells, which keeps the columns aligned. For example,
         ' yearMin "5" and yearMax "8" give 4 year columns.
         For e = YearMin_int To YearMax_int
-            s = s + " <th scope='col' width='100'>" + cat3.Columns.Item(e).ColumnName + "</th>"
+            s = s + " <th scope='col' width='100'>" + cat3.Columns.Item(e - YearMin_int + 2).ColumnName + "</th>"
         Next
         s = s + "</tr>"
 
@@ -1057,8 +1057,8 @@ Public Class AppHelper
 
     Public Shared Function ItemCurr_Cat3STDstill(Drow As DataRowView, yearMin As String, yearMax As String) As String
         Dim s As String = " <tr class='row2'>"
-        s = s & " <td>" & "" + Drow(0) + "" & " </td>" _
-              & " <td>" & " <span>" & "" + Drow(1) + "" & " </span></td>"""
+        s = s & " <td>" & "" & Drow(0) & "" & " </td>" _
+              & " <td>" & " <span>" & "" & Drow(1) & "" & " </span></td>"
 
         Dim YearMin_int As Int16 = CInt(yearMin)
         Dim YearMax_int As Int16 = CInt(yearMax)
@@ -1069,7 +1069,7 @@ Public Class AppHelper
         ' therefore needs at least col + 3 columns.
         Dim n As Int16 = 2
         For e As Int16 = 0 To col
-            s = s & "  <td>" & "" + Drow(n) + "" & " </td>"
+            s = s & "  <td>" & "" & Drow(n) & "" & " </td>"
             n = n + 1
         Next
 
