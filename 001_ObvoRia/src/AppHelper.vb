@@ -299,10 +299,10 @@ Public Class AppHelper
             ' Each Replace call runs over the whole template in chain order. A placeholder that is
             ' the start of a longer one therefore has to be replaced after the longer ones. That
             ' is why $ResultG_AU, $ResultG_Aplus and $ResultG_Aminus come before $ResultG_A (and
-            ' the plus and minus of B, C and D before B, C and D), $ResultG_PD before $ResultG_P, $ResultG_TR before $ResultG_T, and $ResultG_IP before
-            ' $ResultG_I. Done the other way round, "$ResultG_Aplus" would become the A count
-            ' followed by the literal text "plus". Every column here goes through ToString, so a
-            ' DBNull count prints as an empty cell.
+            ' the plus and minus of B, C and D before B, C and D), $ResultG_PD before $ResultG_P,
+            ' $ResultG_TR before $ResultG_T, and $ResultG_IP before $ResultG_I. Done the other way
+            ' round, "$ResultG_Aplus" would become the A count followed by the literal text "plus".
+            ' Every column here goes through ToString, so a DBNull count prints as an empty cell.
             sb.AppendLine(ItemCurr_Cat4SubjectResult.Replace("$CURR_BranchID", row("CURR_BranchID").ToString()).Replace("$subjectname", row("subjectname").ToString()).Replace("$ResultPeriod", row("ResultPeriod").ToString()).Replace("$ResultG_AU", row("ResultG_AU").ToString()).Replace("$ResultG_IP", row("ResultG_IP").ToString()).Replace("$ResultG_TR", row("ResultG_TR").ToString()).Replace("$ResultG_Aplus", row("ResultG_Aplus").ToString()).Replace("$ResultG_Aminus", row("ResultG_Aminus").ToString()).Replace("$ResultG_A", row("ResultG_A").ToString()).Replace("$ResultG_Bplus", row("ResultG_Bplus").ToString()).Replace("$ResultG_Bminus", row("ResultG_Bminus").ToString()).Replace("$ResultG_B", row("ResultG_B").ToString()).Replace("$ResultG_Cplus", row("ResultG_Cplus").ToString()).Replace("$ResultG_Cminus", row("ResultG_Cminus").ToString()).Replace("$ResultG_C", row("ResultG_C").ToString()).Replace("$ResultG_Dplus", row("ResultG_Dplus").ToString()).Replace("$ResultG_Dminus", row("ResultG_Dminus").ToString()).Replace("$ResultG_D", row("ResultG_D").ToString()).Replace("$ResultG_F", row("ResultG_F").ToString()).Replace("$ResultG_S", row("ResultG_S").ToString()).Replace("$ResultG_U", row("ResultG_U").ToString()).Replace("$ResultG_V", row("ResultG_V").ToString()).Replace("$ResultG_W", row("ResultG_W").ToString()).Replace("$ResultG_I", row("ResultG_I").ToString()).Replace("$ResultG_PD", row("ResultG_PD").ToString()).Replace("$ResultG_P", row("ResultG_P").ToString()).Replace("$ResultG_T", row("ResultG_T").ToString()).Replace("$Totalregist", row("Totalregist").ToString()).Replace("$totalPass", row("totalPass").ToString()).Replace("$ResultG_E", row("ResultG_E").ToString()))
         Next
 
