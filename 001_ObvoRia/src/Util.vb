@@ -48,18 +48,18 @@ Public Class Util
 
 #Region "ListItem"
     Public Shared Shadows Function Items(ByVal key As String) As String
-        Dim Lists As List(Of String)
+        Dim Lists As Dictionary(Of String, String)
         Lists = ListItem()
         Items = Lists(key)
     End Function
 
-    Public Shared Function ListItem() As List(Of String)
+    Public Shared Function ListItem() As Dictionary(Of String, String)
 
-        Dim Lists As New List(Of String)
+        Dim Lists As New Dictionary(Of String, String)
         Dim i As Integer
 
         For i = 1 To 8
-            Lists.Add("IntroID" & i)
+            Lists.Add("IntroID" & i, "")
             Lists("IntroID" & i) = "Detail"
         Next
         Return Lists
