@@ -95,7 +95,7 @@ Public Class Excel
         Dim vProcesses() As Process
         vProcesses = Process.GetProcesses(".")
         For Each p As Process In vProcesses
-            If p.ProcessName.Contains("EXCEL") AndAlso started.Contains(p.Id) Then
+            If started.Contains(p.Id) AndAlso p.ProcessName.Contains("EXCEL") Then
                 p.Kill()
             End If
         Next
@@ -105,6 +105,6 @@ Public Class Excel
         GetCurrentRange = CStr(String.Format("{0}{1}{2}", If(c > 90, Chr(64 + (c - 65) \ 26), ""), Chr(65 + (c - 65) Mod 26), r))
     End Function
     Private Shared Function ExcelIds() As List(Of Integer)
-        Return Process.GetProcesses(".").Where(Function(p) p.ProcessName.Contains("EXCEL")).Select(Function(p) p.Id).ToList()
+        Return Process.GetProcessesByName("EXCEL").Select(Function(p) p.Id).ToList()
     End Function
 End Class
