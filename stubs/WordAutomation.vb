@@ -41,6 +41,8 @@ Namespace Microsoft.Office.Interop.Word
         Friend Body As String
 
         Public Property Saved As Boolean = True
+        ' The file the document was opened from or last saved to; Nothing for a new document.
+        Public Property FullName As String
         Public ReadOnly Property ActiveWindow As Window
 
         Friend Sub New(ByVal prolog As String, ByVal body As String)
@@ -52,7 +54,7 @@ Namespace Microsoft.Office.Interop.Word
         Friend Shared Function Read(ByVal fileName As String) As Document
             Dim rtf As String = File.ReadAllText(fileName, Latin1)
             Dim bodyStart As Integer = Header.Match(rtf).Length
-            Return New Document(rtf.Substring(0, bodyStart), rtf.Substring(bodyStart, rtf.LastIndexOf("}"c) - bodyStart))
+            Return New Document(rtf.Substring(0, bodyStart), rtf.Substring(bodyStart, rtf.LastIndexOf("}"c) - bodyStart)) With {.FullName = Path.GetFullPath(fileName)}
         End Function
 
         Public Function Range() As Range
@@ -75,6 +77,7 @@ Namespace Microsoft.Office.Interop.Word
 
         Public Sub SaveAs(ByVal FileName As String)
             File.WriteAllText(FileName, prolog & Body & "}", Latin1)
+            Me.FullName = Path.GetFullPath(FileName)
             Saved = True
         End Sub
 
@@ -151,6 +154,12 @@ Namespace Microsoft.Office.Interop.Word
             Me.start = start
             Me.finish = finish
         End Sub
+
+        Public ReadOnly Property [End] As Integer
+            Get
+                Return finish
+            End Get
+        End Property
 
         Public Property Text As String
             Get

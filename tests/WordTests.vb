@@ -39,6 +39,10 @@ Public Class WordTests
         Dim merged As String = File.ReadAllText(Path.Combine(folder, "merged.doc"))
         Assert.Matches("First\\par\s*Second\\par", merged)
         Assert.False(File.Exists(files(0)) OrElse File.Exists(files(1)))
+
+        Dim kept As String = Rtf("c.doc", "\pard Third\par")
+        Assert.ThrowsAny(Of Exception)(Sub() word.MergeFiles({kept, Path.Combine(folder, "missing.doc")}, Path.Combine(folder, "merged2.doc")))
+        Assert.True(File.Exists(kept))
     End Sub
 
     <Fact>
@@ -48,15 +52,20 @@ Public Class WordTests
         word.SaveAs(Path.Combine(folder, "host-out.doc"))
 
         Assert.Matches("Before Inserted\s* After\\par", File.ReadAllText(Path.Combine(folder, "host-out.doc")))
+
+        word.MergeFiles("Nowhere", {Rtf("p1.doc", "One"), Rtf("p2.doc", "Two")})
+        word.SaveAs(Path.Combine(folder, "host-out.doc"))
+        Assert.Matches("Before Inserted\s* After\\par\s*One\s*Two\s*\}$", File.ReadAllText(Path.Combine(folder, "host-out.doc")))
     End Sub
 
     <Fact>
     Public Sub WriteLineGoesIntoANewDocument()
         Dim word As New Word()
-        word.WriteLine("Hello")
+        word.Write("Hello ")
+        word.WriteLine("world")
         word.SaveAs(Path.Combine(folder, "new.doc"))
 
-        Assert.Matches("^\{\\rtf1.*\}Hello\\par \}$", File.ReadAllText(Path.Combine(folder, "new.doc")))
+        Assert.Matches("^\{\\rtf1.*\}Hello world\\par \}$", File.ReadAllText(Path.Combine(folder, "new.doc")))
     End Sub
 
     <Fact>

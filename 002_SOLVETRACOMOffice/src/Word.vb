@@ -34,12 +34,19 @@ Partial Public Class Word
     Public Sub New(ByVal file As String)
 
         app = New ApplicationClass()
-        w = app.Documents.Open(file)
+        Try
+            w = app.Documents.Open(file)
+        Catch
+            ' Quits the Word just started, so a failed open leaves no process behind.
+            app.Quit()
+            Throw
+        End Try
 
     End Sub
 
     Public Sub ClearText()
         w.Range().Text = ""
+        se = 0
     End Sub
     Public Sub ClearFormFields()
         w.ResetFormFields()
@@ -47,11 +54,15 @@ Partial Public Class Word
 
     Public Sub Write(ByVal str As String)
         ' Reads the range text and assigns it back with str appended, so the whole range is
-        ' replaced.
-        w.Range(st, se).Text &= str
+        ' replaced; the range then ends after str, and the next write follows it.
+        Dim written As Range = w.Range(st, se)
+        written.Text &= str
+        se = written.End
     End Sub
     Public Sub WriteLine(ByVal str As String)
-        w.Range(st, se).Text &= str & vbCrLf
+        Dim written As Range = w.Range(st, se)
+        written.Text &= str & vbCrLf
+        se = written.End
     End Sub
 
     Public Function GetBookMarksName() As List(Of String)
@@ -69,19 +80,18 @@ Partial Public Class Word
         Dim newFile As Document = app.Documents.Add()
         For Each vFile In file
             newFile.ActiveWindow.Selection.InsertFile(vFile)
-            ' Each source is deleted right after it is inserted, so it is already gone if a later
-            ' insert or the save fails.
-            System.IO.File.Delete(vFile)
         Next
         newFile.SaveAs(output)
+        ' The sources are deleted only once the merged document is saved.
+        DeleteFiles(file)
         newFile.Close()
 
     End Sub
     Public Sub MergeFiles(ByVal bookmarkName As String, ByVal file() As String)
         Dim courentRange As Range = GetBookMark(bookmarkName), vFile As String
-        ' If no bookmark range is found, the files are inserted into the whole document.
+        ' If no bookmark range is found, the files go at the end of the document.
         If courentRange Is Nothing Then
-            courentRange = w.Range()
+            courentRange = w.Range(w.Range().End, w.Range().End)
         End If
         For Each vFile In file
             courentRange.InsertFile(vFile)
@@ -99,8 +109,9 @@ Partial Public Class Word
 
     Public Sub SaveAs(ByVal filename As String)
         Try
-            ' Any existing file at filename is removed before saving.
-            If System.IO.File.Exists(filename) Then : System.IO.File.Delete(filename) : End If
+            ' Any existing file at filename is removed before saving, except the document's own
+            ' file, which Word holds open.
+            If System.IO.File.Exists(filename) AndAlso Not System.IO.Path.GetFullPath(filename).Equals(w.FullName, StringComparison.OrdinalIgnoreCase) Then : System.IO.File.Delete(filename) : End If
             w.SaveAs(filename)
             ' Pumps Windows messages until Word reports the document saved.
             While Not w.Saved
