@@ -69,6 +69,20 @@ Public Class WordTests
     End Sub
 
     <Fact>
+    Public Sub KillLeavesAWordItDidNotStartRunning()
+        Dim other As String = Path.Combine(Directory.CreateDirectory(Path.Combine(folder, "other")).FullName, "WINWORD")
+        File.Copy("/bin/sleep", other)
+        Dim running As Process = Process.Start(other, "30")
+        Try
+            Dim word As New Word()
+            word.Close()
+            Assert.False(running.WaitForExit(500))
+        Finally
+            If Not running.HasExited Then running.Kill()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ShippedTemplatesHoldTheBookmarksThatGenerateFills()
         Dim intro As New Word(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "template", "intro.doc"))
         Assert.Equal(Enumerable.Range(1, 8).Select(Function(i) "IntroID" & i), intro.GetBookMarksName())

@@ -16,6 +16,10 @@ Partial Public Class Word
     ''' Shared, so every Word instance reports the same most recent error.
     ''' </summary>
     Private Shared _InnerException As Exception
+    ''' <summary>
+    ''' Ids of the WINWORD processes that Word instances started; Kill ends only these.
+    ''' </summary>
+    Private Shared started As New List(Of Integer)
 
     Public Property InnerException As Exception
         Get
@@ -27,13 +31,17 @@ Partial Public Class Word
     End Property
 
     Public Sub New()
+        Dim running As List(Of Integer) = WordIds()
         app = New ApplicationClass()
+        started.AddRange(WordIds().FindAll(Function(id) Not running.Contains(id)))
         w = app.Documents.Add
 
     End Sub
     Public Sub New(ByVal file As String)
 
+        Dim running As List(Of Integer) = WordIds()
         app = New ApplicationClass()
+        started.AddRange(WordIds().FindAll(Function(id) Not running.Contains(id)))
         Try
             w = app.Documents.Open(file)
         Catch
@@ -134,7 +142,7 @@ Partial Public Class Word
         Catch ex As Exception
             _InnerException = ex
         Finally
-            ' Runs even after a failure and ends every WINWORD process on the machine.
+            ' Runs even after a failure and ends the WINWORD processes that Word instances started.
             Kill()
         End Try
        
@@ -143,9 +151,12 @@ Partial Public Class Word
     Public Shared Sub Kill()
         Dim proc() = Process.GetProcessesByName("WINWORD")
         For Each p As Process In proc
-            p.Kill()
+            If started.Contains(p.Id) Then p.Kill()
         Next
     End Sub
+    Private Shared Function WordIds() As List(Of Integer)
+        Return Process.GetProcessesByName("WINWORD").Select(Function(p) p.Id).ToList()
+    End Function
     Public Shared Function Exception() As Exception
         Return _InnerException
     End Function
