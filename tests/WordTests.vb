@@ -43,6 +43,9 @@ Public Class WordTests
         Dim kept As String = Rtf("c.doc", "\pard Third\par")
         Assert.ThrowsAny(Of Exception)(Sub() word.MergeFiles({kept, Path.Combine(folder, "missing.doc")}, Path.Combine(folder, "merged2.doc")))
         Assert.True(File.Exists(kept))
+
+        word.MergeFiles({kept, Rtf("d.doc", "\pard Fourth\par")}, kept)
+        Assert.Matches("Third\\par\s*Fourth\\par", File.ReadAllText(kept))
     End Sub
 
     <Fact>

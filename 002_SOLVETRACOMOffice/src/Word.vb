@@ -90,8 +90,9 @@ Partial Public Class Word
             newFile.ActiveWindow.Selection.InsertFile(vFile)
         Next
         newFile.SaveAs(output)
-        ' The sources are deleted only once the merged document is saved.
-        DeleteFiles(file)
+        ' The sources are deleted only once the merged document is saved, and output is kept
+        ' where it is one of them.
+        DeleteFiles(Array.FindAll(file, Function(f) Not Path.GetFullPath(f).Equals(Path.GetFullPath(output), StringComparison.OrdinalIgnoreCase)))
         newFile.Close()
 
     End Sub
