@@ -20,16 +20,12 @@ Public Class Excel
     Private started As New List(Of Integer)
 
     Public Sub Create()
-        Dim running As List(Of Integer) = ExcelIds()
-        xlsExcel = New Microsoft.Office.Interop.Excel.ApplicationClass()
-        started = ExcelIds().FindAll(Function(id) Not running.Contains(id))
+        StartExcel()
         wkbExcel = xlsExcel.Workbooks.Add()
         wksExcel = wkbExcel.ActiveSheet
     End Sub
     Public Sub Open(ByVal filename As String)
-        Dim running As List(Of Integer) = ExcelIds()
-        xlsExcel = New Microsoft.Office.Interop.Excel.ApplicationClass()
-        started = ExcelIds().FindAll(Function(id) Not running.Contains(id))
+        StartExcel()
         wkbExcel = xlsExcel.Workbooks.Open(filename)
 
         wksExcel = wkbExcel.ActiveSheet
@@ -104,6 +100,14 @@ Public Class Excel
         ' For example, c = 66 and r = 3 give "B3", and c = 92 and r = 3 give "AB3".
         GetCurrentRange = CStr(String.Format("{0}{1}{2}", If(c > 90, Chr(64 + (c - 65) \ 26), ""), Chr(65 + (c - 65) Mod 26), r))
     End Function
+    ''' <summary>
+    ''' Starts Excel and notes the EXCEL processes that appeared with it.
+    ''' </summary>
+    Private Sub StartExcel()
+        Dim running As List(Of Integer) = ExcelIds()
+        xlsExcel = New Microsoft.Office.Interop.Excel.ApplicationClass()
+        started = ExcelIds().FindAll(Function(id) Not running.Contains(id))
+    End Sub
     Private Shared Function ExcelIds() As List(Of Integer)
         Return Process.GetProcessesByName("EXCEL").Select(Function(p) p.Id).ToList()
     End Function

@@ -31,17 +31,13 @@ Partial Public Class Word
     End Property
 
     Public Sub New()
-        Dim running As List(Of Integer) = WordIds()
-        app = New ApplicationClass()
-        started.AddRange(WordIds().FindAll(Function(id) Not running.Contains(id)))
+        app = StartWord()
         w = app.Documents.Add
 
     End Sub
     Public Sub New(ByVal file As String)
 
-        Dim running As List(Of Integer) = WordIds()
-        app = New ApplicationClass()
-        started.AddRange(WordIds().FindAll(Function(id) Not running.Contains(id)))
+        app = StartWord()
         Try
             w = app.Documents.Open(file)
         Catch
@@ -68,9 +64,7 @@ Partial Public Class Word
         se = written.End
     End Sub
     Public Sub WriteLine(ByVal str As String)
-        Dim written As Range = w.Range(st, se)
-        written.Text &= str & vbCrLf
-        se = written.End
+        Write(str & vbCrLf)
     End Sub
 
     Public Function GetBookMarksName() As List(Of String)
@@ -155,6 +149,14 @@ Partial Public Class Word
             If started.Contains(p.Id) Then p.Kill()
         Next
     End Sub
+    ''' <summary>
+    ''' Starts Word and notes the WINWORD processes that appeared with it.
+    ''' </summary>
+    Private Shared Function StartWord() As Microsoft.Office.Interop.Word.Application
+        Dim running As List(Of Integer) = WordIds()
+        StartWord = New ApplicationClass()
+        started.AddRange(WordIds().FindAll(Function(id) Not running.Contains(id)))
+    End Function
     Private Shared Function WordIds() As List(Of Integer)
         Return Process.GetProcessesByName("WINWORD").Select(Function(p) p.Id).ToList()
     End Function
