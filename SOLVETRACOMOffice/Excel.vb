@@ -34,7 +34,7 @@ Public Class Excel
     Public Sub Cells(ByVal cell As String, ByVal dta As String)
         wksExcel.Range(cell).Value = dta
     End Sub
-    Public Sub [FillDataSet](ByVal dv As System.Data.DataView)
+    Public Sub FillDataSet(ByVal dv As System.Data.DataView)
 
         With wksExcel
             ' Blanks the fixed block A1:Z35536, then writes from its first row.
@@ -88,9 +88,7 @@ Public Class Excel
         xlsExcel.Quit()
 
         ' Ends the EXCEL processes that this instance started, and no other.
-        Dim vProcesses() As Process
-        vProcesses = Process.GetProcesses(".")
-        For Each p As Process In vProcesses
+        For Each p As Process In Process.GetProcesses(".")
             If started.Contains(p.Id) AndAlso p.ProcessName.Contains("EXCEL") Then
                 p.Kill()
             End If
@@ -98,7 +96,7 @@ Public Class Excel
     End Sub
     Private Function GetCurrentRange() As String
         ' For example, c = 66 and r = 3 give "B3", and c = 92 and r = 3 give "AB3".
-        GetCurrentRange = CStr(String.Format("{0}{1}{2}", If(c > 90, Chr(64 + (c - 65) \ 26), ""), Chr(65 + (c - 65) Mod 26), r))
+        GetCurrentRange = String.Format("{0}{1}{2}", If(c > 90, Chr(64 + (c - 65) \ 26), ""), Chr(65 + (c - 65) Mod 26), r)
     End Function
     ''' <summary>
     ''' Starts Excel and notes the EXCEL processes that appeared with it.

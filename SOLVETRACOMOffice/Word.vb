@@ -68,11 +68,11 @@ Partial Public Class Word
     End Sub
 
     Public Function GetBookMarksName() As List(Of String)
-        Dim courentList As New List(Of String)
+        Dim currentList As New List(Of String)
         For Each bk As Bookmark In w.Bookmarks
-            courentList.Add(bk.Name)
+            currentList.Add(bk.Name)
         Next
-        Return courentList
+        Return currentList
     End Function
     Public Function Exists(ByVal id As String) As Boolean
         Return w.Bookmarks.Exists(id)
@@ -91,13 +91,13 @@ Partial Public Class Word
 
     End Sub
     Public Sub MergeFiles(ByVal bookmarkName As String, ByVal file() As String)
-        Dim courentRange As Range = GetBookMark(bookmarkName), vFile As String
+        Dim currentRange As Range = GetBookMark(bookmarkName), vFile As String
         ' If no bookmark range is found, the files go at the end of the document.
-        If courentRange Is Nothing Then
-            courentRange = w.Range(w.Range().End, w.Range().End)
+        If currentRange Is Nothing Then
+            currentRange = w.Range(w.Range().End, w.Range().End)
         End If
         For Each vFile In file
-            courentRange.InsertFile(vFile)
+            currentRange.InsertFile(vFile)
         Next
     End Sub
 
@@ -144,8 +144,7 @@ Partial Public Class Word
     End Sub
 
     Public Shared Sub Kill()
-        Dim proc() = Process.GetProcessesByName("WINWORD")
-        For Each p As Process In proc
+        For Each p As Process In Process.GetProcessesByName("WINWORD")
             If started.Contains(p.Id) Then p.Kill()
         Next
     End Sub
