@@ -173,15 +173,15 @@ Public Class DBUtil
                 ' as Nothing, and OuterXml then throws.
                 If node.Name = "FULLPAPER" Then
                     Dim child As XmlNode = node.FirstChild
-                    Dim IntroENDataSet As DataSet = New DataSet
-                    Dim srObjective As New StringReader(child.OuterXml)
-                    IntroENDataSet.ReadXml(srObjective)
+                    Dim dsObjective As DataSet = New DataSet
+                    Dim srContent As New StringReader(child.OuterXml)
+                    dsObjective.ReadXml(srContent)
 
                     child = child.NextSibling
-                    srObjective = New StringReader(child.OuterXml)
+                    srContent = New StringReader(child.OuterXml)
 
                     Dim dsIndex1 As DataSet = New DataSet(child.Name)
-                    dsIndex1.ReadXml(srObjective)
+                    dsIndex1.ReadXml(srContent)
 
                     Dim dsIndex As DataSet = New DataSet
                     If dsIndex1.Tables.Count > 0 Then
@@ -196,9 +196,9 @@ Public Class DBUtil
                     End If
 
                     child = child.NextSibling
-                    srObjective = New StringReader(child.OuterXml)
+                    srContent = New StringReader(child.OuterXml)
                     Dim dsTextIndex As DataSet = New DataSet(child.Name)
-                    dsTextIndex.ReadXml(srObjective)
+                    dsTextIndex.ReadXml(srContent)
 
                     If dsTextIndex.Tables.Count > 0 Then
                         dsIndex.Tables.Add(dsTextIndex.Tables(0).Copy)
@@ -207,9 +207,9 @@ Public Class DBUtil
                     End If
 
                     child = child.NextSibling
-                    srObjective = New StringReader(child.OuterXml)
+                    srContent = New StringReader(child.OuterXml)
                     Dim dsNoIndex As DataSet = New DataSet(child.Name)
-                    dsNoIndex.ReadXml(srObjective)
+                    dsNoIndex.ReadXml(srContent)
                     If dsNoIndex.Tables.Count > 0 Then
                         dsIndex.Tables.Add(dsNoIndex.Tables(0).Copy)
                     Else
@@ -218,7 +218,7 @@ Public Class DBUtil
                     End If
 
                     Dim objectMapping As ObjectMapping = New ObjectMapping
-                    objectMapping.Objective = IntroENDataSet
+                    objectMapping.Objective = dsObjective
                     objectMapping.Index = dsIndex
                     listDataSet.Add(objectMapping)
                 ElseIf node.Name = "FULLPAPER2" Then
