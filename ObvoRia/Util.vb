@@ -48,9 +48,7 @@ Public Class Util
 
 #Region "ListItem"
     Public Shared Shadows Function Items(ByVal key As String) As String
-        Dim Lists As Dictionary(Of String, String)
-        Lists = ListItem()
-        Items = Lists(key)
+        Items = ListItem()(key)
     End Function
 
     Public Shared Function ListItem() As Dictionary(Of String, String)
@@ -59,8 +57,7 @@ Public Class Util
         Dim i As Integer
 
         For i = 1 To 8
-            Lists.Add("IntroID" & i, "")
-            Lists("IntroID" & i) = "Detail"
+            Lists.Add("IntroID" & i, "Detail")
         Next
         Return Lists
     End Function

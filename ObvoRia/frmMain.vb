@@ -19,7 +19,6 @@ Public Class frmMain
                 lstProc.Items.Clear()
                 Dim wIntro As New Word(Application.StartupPath & "/template/intro.doc")
                 Dim tblIntro As DataTable = IntroDataSet.Item(0).Tables(0)
-                Dim i As Integer = 0
                 For Each row As DataRow In tblIntro.Rows
                     Dim IntroID As String = row("IntroID").ToString()
                     ' A row with an empty IntroID writes nothing, yet is still listed as "pass".
