@@ -58,7 +58,6 @@ Public Class AppHelper
         Dim sb As StringBuilder = New StringBuilder()
         sb.AppendLine(HeaderQ)
 
-        Dim kpinum As Integer = 0
         Dim vResult As DataView = dtResult.DefaultView
 
         For Each row As DataRowView In dtCds.DefaultView
@@ -108,15 +107,13 @@ Public Class AppHelper
         Dim sb As StringBuilder = New StringBuilder()
         sb.AppendLine(HeaderA)
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In dtCds.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             ' CdsValues has two sentinels, compared by exact equality: DBNull or -0.000001 prints
             ' "-", and -0.000002 prints an empty cell. Any other value gets group separators and
             ' up to three decimals, e.g. 1234567.5 gives "1,234,567.5". Because the format has
             ' only '#' digits, 0 also gives an empty string.
-            val = If(IsDBNull(row("CdsValues")) OrElse row("CdsValues") = -0.000001, "-", If(row("CdsValues") = -0.000002, "", CDec(row("CdsValues")).ToString("#,###,###,###.###")))
+            Dim val = If(IsDBNull(row("CdsValues")) OrElse row("CdsValues") = -0.000001, "-", If(row("CdsValues") = -0.000002, "", CDec(row("CdsValues")).ToString("#,###,###,###.###")))
             ' The closing parenthesis after AppendLine makes this a StringBuilder.Replace over the
             ' whole buffer built so far, not a String.Replace on the template. It still fills only
             ' the current row, because earlier rows have already had their $CdsProcessValue
@@ -144,10 +141,8 @@ Public Class AppHelper
         Dim sb As StringBuilder = New StringBuilder()
         sb.AppendLine(HeaderTeacherNow)
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In dtTeachernow.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             ' tname0 and tname1 are inserted without ToString, so a DBNull in either throws
             ' InvalidCastException; columns read with ToString print an empty cell instead. Values
             ' are not HTML-encoded, so any markup in them becomes part of the table.
@@ -167,10 +162,8 @@ Public Class AppHelper
         Dim sb As StringBuilder = New StringBuilder()
         sb.AppendLine(HeaderTeacherTeach)
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In dtTeacherteach.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             ' Number and STFNAME go in without ToString, so neither may be DBNull.
             sb.AppendLine(ItemTeacherTeach.Replace("$Number", row("Number")).Replace("$STFNAME", row("STFNAME")))
         Next
@@ -189,10 +182,8 @@ Public Class AppHelper
         Dim sb As StringBuilder = New StringBuilder()
         sb.AppendLine(HeaderCurr_kpi13)
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In dtkpi13.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             sb.AppendLine(ItemCurr_kpiid13.Replace("$rowid", row("rowid")).Replace("$CdsName", row("CdsName")).Replace("$ItemResult", row("ItemResult")))
         Next
 
@@ -209,10 +200,8 @@ Public Class AppHelper
         Dim sb As StringBuilder = New StringBuilder()
         sb.AppendLine(HeaderCurr_Cat2CDSName)
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In cat2.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             sb.AppendLine(ItemCurr_Cat2CDSName.Replace("$CDSName", row("CDSName")).Replace("$CdsValues", row("CdsValues")))
         Next
 
@@ -229,10 +218,8 @@ Public Class AppHelper
         Dim sb As StringBuilder = New StringBuilder()
         sb.AppendLine(HeaderCurr_Cat2)
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In cat2.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             sb.AppendLine(ItemCurr_Cat2.Replace("$KpiName", row("KpiName")).Replace("$KpiResult", row("KpiResult")))
         Next
 
@@ -250,10 +237,8 @@ Public Class AppHelper
         Dim sb As StringBuilder = New StringBuilder()
         sb.AppendLine(HeaderCurr_Cat4)
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In cat2.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             sb.AppendLine(ItemCurr_Cat4.Replace("$KpiName", row("KpiName")).Replace("$TQFresults", row("TQFresults")).Replace("$TQFCarisPass", row("TQFCarisPass")))
         Next
 
@@ -270,10 +255,8 @@ Public Class AppHelper
         Dim sb As StringBuilder = New StringBuilder()
         sb.AppendLine(HeaderCurr_Cat4NotOpen)
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In cat2.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             ' CURR_BranchID and subjectname are inserted without ToString and must not be DBNull;
             ' the other three columns print an empty cell for DBNull.
             sb.AppendLine(ItemCurr_Cat4NotOpen.Replace("$CURR_BranchID", row("CURR_BranchID")).Replace("$subjectname", row("subjectname")).Replace("$ResultPeriod", row("ResultPeriod").ToString()).Replace("$Causes", row("Causes").ToString()).Replace("$remedys", row("remedys").ToString()))
@@ -292,10 +275,8 @@ Public Class AppHelper
         Dim sb As StringBuilder = New StringBuilder()
         sb.AppendLine(HeaderCurr_SubjectResult)
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In cat2.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             ' Each Replace call runs over the whole template in chain order. A placeholder that is
             ' the start of a longer one therefore has to be replaced after the longer ones. That
             ' is why $ResultG_AU, $ResultG_Aplus and $ResultG_Aminus come before $ResultG_A (and
@@ -320,10 +301,8 @@ Public Class AppHelper
         Dim sb As StringBuilder = New StringBuilder()
         sb.AppendLine(HeaderCurr_Cat4vocation)
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In cat2.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             sb.AppendLine(ItemCurr_Cat4vocation.Replace("$ActivityName", row("ActivityName").ToString()).Replace("$TeacherNum", row("TeacherNum").ToString()).Replace("$StaffNum", row("StaffNum").ToString()).Replace("$Summary", row("Summary").ToString()))
         Next
 
@@ -341,10 +320,8 @@ Public Class AppHelper
         Dim sb As StringBuilder = New StringBuilder()
         sb.AppendLine(HeaderCurr_Cat6Summary)
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In cat6.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             sb.AppendLine(ItemCurr_Cat6Summary.Replace("$criticizeFromEva", row("criticizeFromEva").ToString()).Replace("$commentFromteacher", row("commentFromteacher").ToString()))
         Next
 
@@ -360,10 +337,8 @@ Public Class AppHelper
 
         Dim sb As StringBuilder = New StringBuilder()
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In cat6.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             ' Each row's text is appended whole, with no header and no row template, so the stored
             ' value reaches the converter exactly as written.
             sb.AppendLine(row("suggestionToChange").ToString())
@@ -382,10 +357,8 @@ Public Class AppHelper
         Dim sb As StringBuilder = New StringBuilder()
         sb.AppendLine(HeaderCurr_Cat8Progress)
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In cat8.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             sb.AppendLine(ItemCurr_Cat8Progress.Replace("$Fcplan", row("Fcplan").ToString()).Replace("$datecomplete", row("datecomplete").ToString()).Replace("$UserDo", row("UserDo").ToString()).Replace("$Result", row("Result").ToString()))
         Next
 
@@ -403,10 +376,8 @@ Public Class AppHelper
         Dim sb As StringBuilder = New StringBuilder()
         sb.AppendLine(HeaderCurr_Cat9)
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In cat9.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             sb.AppendLine(ItemCurr_Cat9.Replace("$fullname", row("fullname").ToString()).Replace("$resultname", row("resultname").ToString()))
         Next
 
@@ -426,10 +397,8 @@ Public Class AppHelper
         ' suffix 2.
         sb.AppendLine(HeaderCurr_Cat8Progress)
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In cat8.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             sb.AppendLine(ItemCurr_Cat8Progress2.Replace("$Fcplan2", row("Fcplan2").ToString()).Replace("$datecomplete2", row("datecomplete2").ToString()).Replace("$UserDo2", row("UserDo2").ToString()).Replace("$Result2", row("Result2").ToString()))
         Next
 
@@ -446,10 +415,8 @@ Public Class AppHelper
         Dim sb As StringBuilder = New StringBuilder()
         sb.AppendLine(HeaderCurr_Cat7)
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In cat7.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             sb.AppendLine(ItemCurr_Cat7.Replace("$facterIN", row("facterIN").ToString()).Replace("$facterOut", row("facterOut").ToString()))
         Next
 
@@ -466,10 +433,8 @@ Public Class AppHelper
         Dim sb As StringBuilder = New StringBuilder()
         sb.AppendLine(HeaderCurr_Cat6Summary)
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In cat6.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             sb.AppendLine(ItemCurr_Cat6Summary2.Replace("$criticizeFromEva2", row("criticizeFromEva2").ToString()).Replace("$commentFromteacher2", row("commentFromteacher2").ToString()))
         Next
 
@@ -486,10 +451,8 @@ Public Class AppHelper
         Dim sb As StringBuilder = New StringBuilder()
         sb.AppendLine(HeaderCurr_Cat6opinion)
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In cat5.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             sb.AppendLine(ItemCurr_Cat6opinion.Replace("$Ass_Notic", row("Ass_Notic").ToString()).Replace("$Owner_Notic", row("Owner_Notic").ToString()).Replace("$Plan_Approve", row("Plan_Approve").ToString()))
         Next
 
@@ -507,10 +470,8 @@ Public Class AppHelper
         Dim sb As StringBuilder = New StringBuilder()
         sb.AppendLine(HeaderCurr_Cat5ManageCourse)
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In cat5.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             sb.AppendLine(ItemCurr_Cat5ManageCourse.Replace("$Course_problem", row("Course_problem").ToString()).Replace("$Course_Impact", row("Course_Impact").ToString()).Replace("$Course_Fix", row("Course_Fix").ToString()))
         Next
 
@@ -527,10 +488,8 @@ Public Class AppHelper
         Dim sb As StringBuilder = New StringBuilder()
         sb.AppendLine(HeaderCurr_Cat4KpiAssessResult)
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In cat2.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             sb.AppendLine(ItemCurr_Cat4KpiAssessResult.Replace("$CdsName", row("CdsName").ToString()).Replace("$ItemResult", row("ItemResult").ToString()).Replace("$ItemReff", row("ItemReff").ToString()))
         Next
 
@@ -547,10 +506,8 @@ Public Class AppHelper
         Dim sb As StringBuilder = New StringBuilder()
         sb.AppendLine(HeaderCurr_Cat4SubjectEva)
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In cat2.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             ' Same null rule as the not-open table: CURR_BranchID and subjectname must be
             ' non-null, and the remaining columns go through ToString.
             sb.AppendLine(ItemCurr_Cat4SubjectEva.Replace("$CURR_BranchID", row("CURR_BranchID")).Replace("$subjectname", row("subjectname")).Replace("$Evapoint", row("Evapoint").ToString()).Replace("$ImprovePlan", row("ImprovePlan").ToString()).Replace("$ResultPeriod", row("ResultPeriod").ToString()))
@@ -569,10 +526,8 @@ Public Class AppHelper
         Dim sb As StringBuilder = New StringBuilder()
         sb.AppendLine(HeaderCurr_Cat4TeachNotAll)
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In cat2.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             sb.AppendLine(ItemCurr_Cat4TeachNotAll.Replace("$CURR_BranchID", row("CURR_BranchID")).Replace("$subjectname", row("subjectname")).Replace("$TopicAbsent", row("TopicAbsent").ToString()).Replace("$Causes", row("Causes").ToString()).Replace("$remedys", row("remedys").ToString()))
         Next
 
@@ -589,10 +544,8 @@ Public Class AppHelper
         Dim sb As StringBuilder = New StringBuilder()
         sb.AppendLine(HeaderCurr_Cat4Notnormal)
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In cat2.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             sb.AppendLine(ItemCurr_Cat4Notnormal.Replace("$CURR_BranchID", row("CURR_BranchID")).Replace("$subjectname", row("subjectname")).Replace("$ResultPeriod", row("ResultPeriod").ToString()).Replace("$Mistages", row("Mistages").ToString()).Replace("$Relates", row("Relates").ToString()).Replace("$Causes", row("Causes").ToString()).Replace("$remedys", row("remedys").ToString()))
         Next
 
@@ -614,10 +567,8 @@ Public Class AppHelper
         Dim sb As StringBuilder = New StringBuilder()
         sb.AppendLine(HeaderCurr_Cat3STDstill(cat3, yearMin, yearMax))
 
-        Dim kpinum As Integer = 0
         For Each row As DataRowView In cat3.DefaultView
             If IsDBNull(row) Then Continue For
-            Dim val = ""
             sb.AppendLine(ItemCurr_Cat3STDstill(row, yearMin, yearMax))
         Next
 
@@ -809,7 +760,6 @@ Public Class AppHelper
         ' ItemCurr_Cat3STDstill writes.
         Dim YearMin_int As Int16 = CInt(yearMin)
         Dim YearMax_int As Int16 = CInt(yearMax)
-        Dim col As Int16 = YearMax_int - YearMin_int
         Dim e As Int16
         ' Writes one header cell per year, yearMax - yearMin + 1 in all. ItemCurr_Cat3STDstill
         ' writes the same number of data cells, which keeps the columns aligned. For example,
@@ -1057,8 +1007,8 @@ Public Class AppHelper
 
     Public Shared Function ItemCurr_Cat3STDstill(Drow As DataRowView, yearMin As String, yearMax As String) As String
         Dim s As String = " <tr class='row2'>"
-        s = s & " <td>" & "" & Drow(0) & "" & " </td>" _
-              & " <td>" & " <span>" & "" & Drow(1) & "" & " </span></td>"
+        s = s & " <td>" & Drow(0) & " </td>" _
+              & " <td>" & " <span>" & Drow(1) & " </span></td>"
 
         Dim YearMin_int As Int16 = CInt(yearMin)
         Dim YearMax_int As Int16 = CInt(yearMax)
@@ -1069,7 +1019,7 @@ Public Class AppHelper
         ' therefore needs at least col + 3 columns.
         Dim n As Int16 = 2
         For e As Int16 = 0 To col
-            s = s & "  <td>" & "" & Drow(n) & "" & " </td>"
+            s = s & "  <td>" & Drow(n) & " </td>"
             n = n + 1
         Next
 
@@ -1108,12 +1058,12 @@ Public Class AppHelper
     ''' this method. Nothing and an empty string give "". A non-empty string is turned into RTF. Any
     ''' other type comes back as CStr(obj) without conversion.
     ''' </summary>
-    Public Shared Function Convert(obj As [Object]) As String
+    Public Shared Function Convert(obj As Object) As String
         If obj Is Nothing Then
             Return ""
         End If
 
-        If Type.GetTypeCode(obj.[GetType]()) = TypeCode.[String] Then
+        If Type.GetTypeCode(obj.GetType()) = TypeCode.String Then
             If obj.ToString().Length > 0 Then
                 Return Rtf2Text(CStr(obj))
             Else
