@@ -1065,7 +1065,7 @@ Public Class AppHelper
 
         If Type.GetTypeCode(obj.GetType()) = TypeCode.String Then
             If obj.ToString().Length > 0 Then
-                Return Rtf2Text(CStr(obj))
+                Return Html2Rtf(CStr(obj))
             Else
                 Return ""
             End If
@@ -1112,7 +1112,7 @@ Public Class AppHelper
         Return html
     End Function
 
-    Public Shared Function Rtf2Text(html As String) As String
+    Public Shared Function Html2Rtf(html As String) As String
         Try
 
             ' Font names in the HTML are rewritten before conversion so the output uses one face.
