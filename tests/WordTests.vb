@@ -76,6 +76,10 @@ Public Class WordTests
         Dim other As String = Path.Combine(Directory.CreateDirectory(Path.Combine(folder, "other")).FullName, "WINWORD")
         File.Copy("/bin/sleep", other)
         Dim running As Process = Process.Start(other, "30")
+        ' Until the child has run its file, it does not go by the name WINWORD yet.
+        Do Until Process.GetProcessesByName("WINWORD").Any(Function(p) p.Id = running.Id)
+            Threading.Thread.Sleep(10)
+        Loop
         Try
             Dim word As New Word()
             word.Close()
